@@ -38,10 +38,10 @@ Friend Class Main
                 clsUssInterface.writeUssLogToFile("Error !", "[UssTriggerMain-InitializeConnection]" & ex.Message)
             End Try
 
-            Dim ussdi As New clsUssInterface
+            Dim ussInterface As New clsUssInterface
             ' Records are sent only when the version check returns True.
-            If Not ussdi.wsUssCheckUpdateVersion(False, triggername) Then Exit Sub
-            ussdi.wsUssSendAgent(triggername)
+            If Not ussInterface.wsUssCheckUpdateVersion(False, triggername) Then Exit Sub
+            ussInterface.wsUssSendAgent(triggername)
 
         Catch ex As Exception
             clsUssInterface.writeUssLogToFile("Error !", "[UssTriggerMain_" & triggername & "]" & ex.Message)
