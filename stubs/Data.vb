@@ -7,13 +7,13 @@ Namespace Data
 
         Public Class DataUtils
             Public Shared Function ExecuteDataReader(sql As String, behavior As CommandBehavior, name As String, flag As Boolean, ParamArray pairs() As Object) As DataTableReader
-                Using c As New MySqlConnection(inOraConn.ConnectionString), k As New MySqlCommand(sql, c)
+                Using c As New MySqlConnection(inOraConn.ConnectionString), cmd As New MySqlCommand(sql, c)
                     For i = 0 To pairs.Length - 1 Step 2
-                        If pairs(i) <> "" Then k.Parameters.AddWithValue(pairs(i), pairs(i + 1))
+                        If pairs(i) <> "" Then cmd.Parameters.AddWithValue(pairs(i), pairs(i + 1))
                     Next
                     c.Open()
                     Dim t As New DataTable
-                    t.Load(k.ExecuteReader(behavior))
+                    t.Load(cmd.ExecuteReader(behavior))
                     Return t.CreateDataReader
                 End Using
             End Function

@@ -60,11 +60,11 @@ Public Class TriggerTests
     End Sub
 
     Private Shared Sub SetUser(name As String, number As String)
-        Using c As New MySqlConnection(Db), k As New MySqlCommand("UPDATE USBSADM.YTK_KULLANICI SET USERNAME = @n, TCKIMLIKNO = @t", c)
-            k.Parameters.AddWithValue("@n", name)
-            k.Parameters.AddWithValue("@t", number)
+        Using c As New MySqlConnection(Db), cmd As New MySqlCommand("UPDATE USBSADM.YTK_KULLANICI SET USERNAME = @n, TCKIMLIKNO = @t", c)
+            cmd.Parameters.AddWithValue("@n", name)
+            cmd.Parameters.AddWithValue("@t", number)
             c.Open()
-            k.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
         End Using
     End Sub
 
